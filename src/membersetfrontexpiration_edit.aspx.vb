@@ -21,7 +21,7 @@ Partial Class Preferences_MemberSetFrontExpiration_Edit
     Dim FormatObject As New POSMySQL.POSControl.FormatClass
 
     Protected Sub Page_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Load
-        If (User.Identity.IsAuthenticated <= False And Session("Member_SetFrontFeature")) Or System.Configuration.ConfigurationManager.AppSettings("ForTestData") = "1" Then
+        If (User.Identity.IsAuthenticated = True And Session("Member_SetFrontFeature")) Or System.Configuration.ConfigurationManager.AppSettings("ForTestData") = "1" Then
             Try
                 objCnn = dbUtil.EstablishConnection
                 Dim strParam As String
@@ -98,7 +98,7 @@ Partial Class Preferences_MemberSetFrontExpiration_Edit
                 chkIsDefaultSetting.Visible = False
                 chkIsDefaultSetting.Checked = True
             Catch ex As Exception
-
+                dvErrorMsg.InnerHtml = Server.HtmlEncode(ex.Message)
             End Try
         End If
     End Sub
@@ -193,7 +193,7 @@ Partial Class Preferences_MemberSetFrontExpiration_Edit
                 dvErrorMsg.InnerHtml = strError
                 txtNumberExpireDate.Focus()
                 Exit Sub
-            ElseIf CInt(txtNumberExpireDate.Text) <= 0 Then
+            ElseIf Math.Round(CDbl(txtNumberExpireDate.Text)) <= 0 Then
                 strError = GetLanguageText(dtLangData, 15, strLangColumnName, "Number of Expire Date must be > 0.")
                 dvErrorMsg.InnerHtml = strError
                 txtNumberExpireDate.Focus()
@@ -248,7 +248,7 @@ Partial Class Preferences_MemberSetFrontExpiration_Edit
             strError = ""
         Catch ex As Exception
             objTran.Rollback()
-            strError = ex.ToString
+            strError = Server.HtmlEncode(ex.Message)
         End Try
         If strError = "" Then
             dvErrorMsg.InnerHtml = ""

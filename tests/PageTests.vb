@@ -1,7 +1,8 @@
 'Talks HTTP to the page served by ../run.sh test and reads the database it writes to.
 Public Class PageTests
     Const Site As String = "http://127.0.0.1:8080/"
-    ReadOnly client As New HttpClient(New HttpClientHandler With {.AllowAutoRedirect = False})
+    ReadOnly cookies As New CookieContainer
+    ReadOnly client As New HttpClient(New HttpClientHandler With {.AllowAutoRedirect = False, .CookieContainer = cookies})
     ReadOnly settingFor As Integer = New Random().Next(100, 1000000)
 
     Private Function GetPage(ByVal page As String) As String
@@ -89,10 +90,13 @@ Public Class PageTests
     End Sub
 
     <Fact>
-    Public Sub A_number_not_above_0_shows_an_error_and_saves_nothing()
+    Public Sub Bad_input_shows_an_error_and_saves_nothing()
         Dim html As String = Open(settingFor)
         Assert.Contains("Number of Expire Date must be numeric only.", Save(html, "optExpireDateAutoSetting", "abc"))
         Assert.Contains("Number of Expire Date must be > 0.", Save(html, "optExpireDateAutoSetting", "0"))
+        Dim tooLong As String = Save(html, "optExpireDateManualSetting", "", "txtSettingDescription", New String("x"c, 300))
+        Assert.Contains("<div id=""dvErrorMsg"">Data too long for column", tooLong)
+        Assert.DoesNotContain("MySqlException", tooLong)
         Assert.Empty(Query("s").Rows)
     End Sub
 
@@ -107,5 +111,8 @@ Public Class PageTests
     Public Sub Editor_loads_only_after_MemberSetFrontFeature()
         Assert.Contains("<span id=""lblHeader""></span>", GetPage("membersetfrontexpiration_edit.aspx?SettingFor=1"))
         Assert.Contains("<span id=""lblHeader"">Member Expiration Setting - Add new member</span>", Open(1))
+        Dim signedOut As New HttpClient
+        signedOut.DefaultRequestHeaders.Add("Cookie", "ASP.NET_SessionId=" & cookies.GetCookies(New Uri(Site))("ASP.NET_SessionId").Value)
+        Assert.Contains("<span id=""lblHeader""></span>", signedOut.GetStringAsync(Site & "membersetfrontexpiration_edit.aspx?SettingFor=1").Result)
     End Sub
 End Class
